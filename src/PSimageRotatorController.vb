@@ -65,7 +65,7 @@ Public Class PSimageRotatorController
 
     ''' <summary>
     ''' Returns "" when the module has no slides. Otherwise it emits one PSimageRotator element
-    ''' per slide, in provider order. Title is not exported, so imported slides have no title.
+    ''' per slide, in provider order.
     ''' </summary>
     Public Function ExportModule(ByVal ModuleID As Integer) As String Implements IPortable.ExportModule
         Dim strXML As String = ""
@@ -77,6 +77,7 @@ Public Class PSimageRotatorController
 
             For Each objpsSlideRotator As PSimageRotatorInfo In colpsSlideRotators
                 strXML += "<PSimageRotator>"
+                strXML += "<title>" & XmlUtils.XMLEncode(objpsSlideRotator.Title) & "</title>"
                 strXML += "<alttext>" & XmlUtils.XMLEncode(objpsSlideRotator.AltText) & "</alttext>"
                 strXML += "<fileurl>" & XmlUtils.XMLEncode(objpsSlideRotator.FileURL) & "</fileurl>"
                 ' Numbers are written with CStr and read back on import with CInt.
@@ -147,6 +148,7 @@ Public Class PSimageRotatorController
         For Each xmlpsSlideRotator In xmlpsSlideRotators.SelectNodes("PSimageRotator")
             Dim objpsSlideRotator As New PSimageRotatorInfo
             objpsSlideRotator.ModuleId = ModuleID
+            objpsSlideRotator.Title = xmlpsSlideRotator.SelectSingleNode("title").InnerText
             objpsSlideRotator.AltText = xmlpsSlideRotator.SelectSingleNode("alttext").InnerText
             objpsSlideRotator.FileURL = xmlpsSlideRotator.SelectSingleNode("fileurl").InnerText
             ' CInt throws if the text is not numeric; contenttype below behaves the same way.

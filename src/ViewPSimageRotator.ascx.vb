@@ -24,7 +24,7 @@ Imports System
 ''' HTML list, interactive, flex slider or full-screen cycle.
 ''' </summary>
 Public Class ViewPSimageRotator
-    Inherits Dotcom.Modules.LicenceMaster.Client.Modules.LicenceMasterClientModuleBase
+    Inherits LicenceMasterClientModuleBase
     Implements IActionable
 
     Protected WithEvents pnlPSImgRotCon As System.Web.UI.HtmlControls.HtmlGenericControl
