@@ -40,7 +40,7 @@ db() {
 }
 
 build() {
-  dotnet build "$top/psSlideRotator.sln" -nologo -v q
+  dotnet build "$top/psSlideRotator.sln" -nologo -v q -clp:ErrorsOnly
 }
 
 deploy() {

@@ -1,0 +1,86 @@
+' Stand-in for DNN's page (Default.aspx): puts the modules of a page on it. Sign-in is not
+' rebuilt: every request acts as the portal's host user.
+Imports System.Web
+Imports System.Web.UI
+Imports System.Web.UI.WebControls
+Imports System.Xml.Linq
+Imports DotNetNuke.Common
+Imports DotNetNuke.Entities.Modules
+Imports DotNetNuke.Entities.Modules.Actions
+Imports DotNetNuke.Entities.Portals
+
+Namespace DotNetNuke.Framework
+
+    ''' <summary>
+    ''' Default.aspx?tabid=T shows each module of page T with its View control and its action links;
+    ''' with mid=M and ctl=KEY it shows module M's control of that key in the module's manifest,
+    ''' or, for Export and Import, the host's pages that hand the module's XML to and from the
+    ''' manifest's business controller.
+    ''' </summary>
+    Public Class DefaultPage
+        Inherits Page
+
+        Private Const HostUserId As Integer = 1
+
+        Protected Overrides Sub OnInit(ByVal e As EventArgs)
+            MyBase.OnInit(e)
+            Dim tabId As Integer = CInt(Request.QueryString("tabid"))
+            Context.Items("PortalSettings") = New PortalSettings(0, tabId, HostUserId)
+            Dim pane As Control = FindControl("ContentPane")
+            Dim controlKey As String = If(Request.QueryString("ctl"), "")
+            For Each objModule As ModuleInfo In New ModuleController().GetTabModules(tabId)
+                If controlKey = "" Then
+                    AddModuleControl(pane, objModule, "")
+                ElseIf CStr(objModule.ModuleID) = Request.QueryString("mid") Then
+                    If controlKey = "Export" OrElse controlKey = "Import" Then
+                        AddPortablePage(pane, objModule, controlKey)
+                    Else
+                        AddModuleControl(pane, objModule, controlKey)
+                    End If
+                End If
+            Next
+        End Sub
+
+        Private Function Manifest(ByVal objModule As ModuleInfo) As XDocument
+            Return XDocument.Load(Server.MapPath("~/DesktopModules/" & objModule.FolderName & "/" & objModule.FolderName & ".dnn"))
+        End Function
+
+        Private Sub AddModuleControl(ByVal pane As Control, ByVal objModule As ModuleInfo, ByVal controlKey As String)
+            Dim src As String = (From c In Manifest(objModule).Descendants("moduleControl") Where c.Element("controlKey").Value = controlKey Select c.Element("controlSrc").Value).First()
+            Dim container As New Panel With {.CssClass = "DnnModule"}
+            pane.Controls.Add(container)
+            container.Controls.Add(New LiteralControl("<h2 class=""Head"">" & HttpUtility.HtmlEncode(objModule.ModuleTitle) & "</h2>"))
+            Dim moduleControl As PortalModuleBase = CType(LoadControl("~/" & src), PortalModuleBase)
+            moduleControl.ID = "ctr" & objModule.ModuleID
+            moduleControl.ModuleConfiguration = objModule
+            container.Controls.Add(moduleControl)
+            Dim actionable As IActionable = TryCast(moduleControl, IActionable)
+            If controlKey = "" AndAlso actionable IsNot Nothing Then
+                For Each action As ModuleAction In actionable.ModuleActions
+                    container.Controls.Add(New HyperLink With {.NavigateUrl = action.Url, .Text = action.Title, .CssClass = "dnnModuleAction"})
+                Next
+            End If
+        End Sub
+
+        Private Sub AddPortablePage(ByVal pane As Control, ByVal objModule As ModuleInfo, ByVal controlKey As String)
+            Dim document As XDocument = Manifest(objModule)
+            Dim controllerClass As String = document.Descendants("businessControllerClass").First().Value
+            Dim version As String = document.Descendants("package").First().Attribute("version").Value
+            Dim controller As IPortable = CType(Activator.CreateInstance(Type.GetType(controllerClass, True)), IPortable)
+            Dim content As New TextBox With {.ID = "content", .TextMode = TextBoxMode.MultiLine, .Rows = 20, .Columns = 100}
+            pane.Controls.Add(content)
+            If controlKey = "Export" Then
+                content.Text = controller.ExportModule(objModule.ModuleID)
+            Else
+                Dim cmdImport As New Button With {.ID = "cmdImport", .Text = "Import"}
+                AddHandler cmdImport.Click, Sub(sender As Object, args As EventArgs)
+                                                controller.ImportModule(objModule.ModuleID, content.Text, version, HostUserId)
+                                                Response.Redirect(Globals.NavigateURL(objModule.TabID), False)
+                                            End Sub
+                pane.Controls.Add(cmdImport)
+            End If
+        End Sub
+
+    End Class
+
+End Namespace
