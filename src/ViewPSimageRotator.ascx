@@ -18,9 +18,9 @@
                 <asp:Panel ID="psHtmlItem" runat="server" CssClass="psHTMLdiv"><%# Eval("HTML") %></asp:Panel>
             </ItemTemplate>
         </asp:Repeater>
-    </asp:Panel>
-    <asp:Panel ID="InterListCon" runat="server" CssClass="psInterListCon" Visible="false">
-        <asp:PlaceHolder ID="psPHInter" runat="server" />
+        <asp:Panel ID="InterListCon" runat="server" CssClass="psInterListCon" Visible="false">
+            <asp:PlaceHolder ID="psPHInter" runat="server" />
+        </asp:Panel>
     </asp:Panel>
     <asp:Panel ID="pnlFlexSlider" runat="server" Visible="false">
         <asp:PlaceHolder ID="psFlexSliderCon" runat="server" />

@@ -50,15 +50,19 @@ deploy() {
   (cd "$top/src" && find . -path ./bin -prune -o -path ./obj -prune -o -type f ! -name '*.vb' ! -name '*.vbproj' -print |
     while read -r f; do mkdir -p "$module/$(dirname "$f")"; cp "$f" "$module/$f"; done)
   # Third-party scripts from npm, under the names the module registers.
-  if [ ! -d "$run/npm/node_modules/jquery" ]; then
+  if [ ! -d "$run/npm/node_modules/jquery.easing" ]; then
     mkdir -p "$run/npm"
-    npm install --prefix "$run/npm" --no-save --silent jquery@1 jquery-cycle >/dev/null
+    npm install --prefix "$run/npm" --no-save --silent jquery@1 jquery-cycle flexslider@2 jquery.easing >/dev/null
   fi
   local nm=$run/npm/node_modules
   cp "$nm/jquery/dist/jquery.min.js" "$site/Resources/Shared/Scripts/jquery/jquery.min.js"
   mkdir -p "$module/scripts"
   cp "$nm/jquery/dist/jquery.min.js" "$module/scripts/jquery.min.js"
   cp "$nm/jquery-cycle/index.js" "$module/scripts/jquery.cycle.all.min.js"
+  cp "$nm/jquery.easing/jquery.easing.min.js" "$module/scripts/jquery.easing.1.3.js"
+  cp "$here/jquery.maximage/jquery.maximage.min.js" "$module/scripts/jquery.maximage.min.js"
+  cp "$nm/flexslider/jquery.flexslider-min.js" "$module/templates/flexslider/"
+  cp "$nm/jquery-cycle/index.js" "$module/templates/fullscreen/jquery.cycle.all.min.js"
 }
 
 web() {
