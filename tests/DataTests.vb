@@ -80,13 +80,16 @@ Public Class DataTests
     End Sub
 
     <Fact>
-    Public Sub FileUrlsResolveToPortalPaths()
+    Public Sub FileIdUrlsResolveToPortalPathsAndOtherUrlsToNothing()
         Clear(106)
-        Dim s = Slide(106, "files") : s.FileURL = "FileID=999999" : s.ThumbFileURL = "http://example.org/t.png"
+        controller.AddPSimageRotator(Slide(106, "file"))
+        Dim s = Slide(106, "other") : s.FileURL = "FileID=999999" : s.ThumbFileURL = "http://example.org/t.png"
         controller.AddPSimageRotator(s)
-        Dim loaded = controller.GetpsSlideRotators(106, 1).Single()
-        Assert.Null(loaded.FilePath)
-        Assert.Null(loaded.ThumbFilePath)
+        Dim loaded = controller.GetpsSlideRotators(106, 1)
+        Assert.Equal("Portals/0/Images/slide1.png", loaded(0).FilePath)
+        Assert.Equal("Portals/0/Images/slide2.png", loaded(0).ThumbFilePath)
+        Assert.Null(loaded(1).FilePath)
+        Assert.Null(loaded(1).ThumbFilePath)
     End Sub
 
     <Fact>
