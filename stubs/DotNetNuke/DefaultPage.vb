@@ -56,7 +56,7 @@ Namespace DotNetNuke.Framework
             container.Controls.Add(moduleControl)
             Dim actionable As IActionable = TryCast(moduleControl, IActionable)
             If controlKey = "" AndAlso actionable IsNot Nothing Then
-                For Each action As ModuleAction In actionable.ModuleActions
+                For Each action As ModuleAction In actionable.ModuleActions.FindAll(Function(a) a.Visible)
                     container.Controls.Add(New HyperLink With {.NavigateUrl = action.Url, .Text = action.Title, .CssClass = "dnnModuleAction"})
                 Next
             End If

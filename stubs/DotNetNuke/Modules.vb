@@ -71,7 +71,6 @@ Namespace DotNetNuke.Entities.Modules
         Public Property TabID As Integer
         Public Property PortalID As Integer
         Public Property ModuleTitle As String
-        Public Property FriendlyName As String
         Public Property FolderName As String
     End Class
 
@@ -195,24 +194,18 @@ End Namespace
 
 Namespace DotNetNuke.Entities.Modules.Actions
 
+    ''' <summary>What the host page shows of an action: a link, when visible.</summary>
     Public Class ModuleAction
-        Public Property ID As Integer
         Public Property Title As String
-        Public Property CommandName As String
-        Public Property CommandArgument As String
-        Public Property Icon As String
         Public Property Url As String
-        Public Property UseActionEvent As Boolean
-        Public Property Secure As SecurityAccessLevel
         Public Property Visible As Boolean
-        Public Property NewWindow As Boolean
     End Class
 
     Public Class ModuleActionCollection
         Inherits List(Of ModuleAction)
 
         Public Overloads Function Add(ByVal ID As Integer, ByVal Title As String, ByVal CmdName As String, ByVal CmdArg As String, ByVal Icon As String, ByVal Url As String, ByVal UseActionEvent As Boolean, ByVal Secure As SecurityAccessLevel, ByVal Visible As Boolean, ByVal NewWindow As Boolean) As ModuleAction
-            Dim action As New ModuleAction With {.ID = ID, .Title = Title, .CommandName = CmdName, .CommandArgument = CmdArg, .Icon = Icon, .Url = Url, .UseActionEvent = UseActionEvent, .Secure = Secure, .Visible = Visible, .NewWindow = NewWindow}
+            Dim action As New ModuleAction With {.Title = Title, .Url = Url, .Visible = Visible}
             Add(action)
             Return action
         End Function

@@ -68,7 +68,6 @@ End Namespace
 Namespace DotNetNuke.Services.FileSystem
 
     Public Class FileInfo
-        Public Property FileId As Integer
         Public Property FileName As String
         ''' <summary>The folder's path under the portal's home directory, "" or ending in "/".</summary>
         Public Property Folder As String

@@ -89,7 +89,7 @@ CREATE PROCEDURE dnn_GetTabModules(p_TabId int)
 SELECT * FROM dnn_Modules WHERE TabID = p_TabId ORDER BY ModuleID //
 
 CREATE PROCEDURE dnn_GetFileById(p_FileId int, p_PortalId int)
-SELECT f.FileId, f.FileName, fo.FolderPath AS Folder
+SELECT f.FileName, fo.FolderPath AS Folder
 FROM dnn_Files f JOIN dnn_Folders fo ON fo.FolderID = f.FolderID
 WHERE f.FileId = p_FileId AND f.PortalId = p_PortalId //
 
