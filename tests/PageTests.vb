@@ -3,7 +3,8 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ' The module in the started host site (stubs/host.sh), read over HTTP as a browser reads it.
-' One class, so its tests run one at a time over the seeded modules.
+' The site's test classes share one collection, so they run one at a time over the seeded modules.
+<Collection("Site")>
 Public Class PageTests
 
     Private Shared ReadOnly client As New HttpClient With {.BaseAddress = New Uri("http://127.0.0.1:8080/")}
@@ -15,6 +16,22 @@ Public Class PageTests
         Assert.True(response.IsSuccessStatusCode, html)
         Assert.DoesNotContain("dnnFormError", html)
         Return html
+    End Function
+
+    ''' <summary>The fields a browser posts with the page's form: inputs (but image buttons) and text areas.</summary>
+    Friend Shared Function FormFields(ByVal html As String) As Dictionary(Of String, String)
+        Dim fields As New Dictionary(Of String, String)
+        For Each input As Match In Regex.Matches(html, "<input ([^>]*)>")
+            Dim attributes As New Dictionary(Of String, String)
+            For Each attribute As Match In Regex.Matches(input.Groups(1).Value, "(\w+)=""([^""]*)""")
+                attributes(attribute.Groups(1).Value) = Net.WebUtility.HtmlDecode(attribute.Groups(2).Value)
+            Next
+            If attributes.ContainsKey("name") AndAlso attributes("type") <> "image" Then fields(attributes("name")) = If(attributes.ContainsKey("value"), attributes("value"), "")
+        Next
+        For Each area As Match In Regex.Matches(html, "<textarea[^>]* name=""([^""]*)""[^>]*>\r?\n?([\s\S]*?)</textarea>")
+            fields(area.Groups(1).Value) = Net.WebUtility.HtmlDecode(area.Groups(2).Value)
+        Next
+        Return fields
     End Function
 
     Friend Shared Function Fill(ByVal moduleId As Integer, ByVal contentType As Integer, ByVal ParamArray slides() As PSimageRotatorInfo) As List(Of PSimageRotatorInfo)
@@ -108,10 +125,8 @@ Public Class PageTests
         Assert.Equal(controller.ExportModule(1), xml)
 
         Dim importPage As String = GetPage("Default.aspx?tabid=2&mid=2&ctl=Import")
-        Dim form As New Dictionary(Of String, String) From {{"content", xml}, {"cmdImport", "Import"}}
-        For Each hidden As Match In Regex.Matches(importPage, "<input type=""hidden"" name=""(__\w+)"" id=""\w+"" value=""([^""]*)""")
-            form(hidden.Groups(1).Value) = hidden.Groups(2).Value
-        Next
+        Dim form As Dictionary(Of String, String) = FormFields(importPage)
+        form("content") = xml : form("cmdImport") = "Import"
         Dim response As HttpResponseMessage = client.PostAsync("Default.aspx?tabid=2&mid=2&ctl=Import", New FormUrlEncodedContent(form)).Result
         Assert.True(response.IsSuccessStatusCode)
 

@@ -2,6 +2,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ' The template layouts (ContentType 3-5) of the seeded modules on tabs 3-5, over HTTP.
+<Collection("Site")>
 Public Class TemplateTests
 
     Private Shared Function ThreeSlides(ByVal moduleId As Integer, ByVal contentType As Integer) As List(Of PSimageRotatorInfo)

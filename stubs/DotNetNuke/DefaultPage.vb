@@ -41,6 +41,14 @@ Namespace DotNetNuke.Framework
             Next
         End Sub
 
+        ''' <summary>
+        ''' Renders without indentation: Mono's writer indents the text of a multi-line text box, so
+        ''' every post of the form would add a tab to it.
+        ''' </summary>
+        Protected Overrides Function CreateHtmlTextWriter(ByVal tw As IO.TextWriter) As HtmlTextWriter
+            Return New HtmlTextWriter(tw, "")
+        End Function
+
         Private Function Manifest(ByVal objModule As ModuleInfo) As XDocument
             Return XDocument.Load(Server.MapPath("~/DesktopModules/" & objModule.FolderName & "/" & objModule.FolderName & ".dnn"))
         End Function
@@ -54,12 +62,28 @@ Namespace DotNetNuke.Framework
             moduleControl.ID = "ctr" & objModule.ModuleID
             moduleControl.ModuleConfiguration = objModule
             container.Controls.Add(moduleControl)
+            AddHandler PreRenderComplete, Sub(sender As Object, args As EventArgs) LocalizeControls(moduleControl, moduleControl.LocalResourceFile)
             Dim actionable As IActionable = TryCast(moduleControl, IActionable)
             If controlKey = "" AndAlso actionable IsNot Nothing Then
                 For Each action As ModuleAction In actionable.ModuleActions.FindAll(Function(a) a.Visible)
                     container.Controls.Add(New HyperLink With {.NavigateUrl = action.Url, .Text = action.Title, .CssClass = "dnnModuleAction"})
                 Next
             End If
+        End Sub
+
+        ''' <summary>Gives each control with a resourcekey attribute its text from the module's resource file.</summary>
+        Private Shared Sub LocalizeControls(ByVal parent As Control, ByVal resourceFile As String)
+            For Each child As Control In parent.Controls
+                Dim attributes As IAttributeAccessor = TryCast(child, IAttributeAccessor)
+                Dim key As String = If(attributes Is Nothing, Nothing, attributes.GetAttribute("resourcekey"))
+                If key <> "" Then
+                    Dim text As String = Services.Localization.Localization.GetString(key, resourceFile)
+                    If TypeOf child Is IButtonControl Then CType(child, IButtonControl).Text = text
+                    If TypeOf child Is ITextControl Then CType(child, ITextControl).Text = text
+                    If TypeOf child Is ImageButton Then CType(child, ImageButton).ToolTip = text
+                End If
+                LocalizeControls(child, resourceFile)
+            Next
         End Sub
 
         Private Sub AddPortablePage(ByVal pane As Control, ByVal objModule As ModuleInfo, ByVal controlKey As String)

@@ -1,0 +1,5 @@
+<script type="text/javascript">
+    jQuery(function () {
+        [CONTROLS]
+    });
+</script>
