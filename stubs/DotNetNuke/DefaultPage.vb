@@ -71,11 +71,16 @@ Namespace DotNetNuke.Framework
             End If
         End Sub
 
-        ''' <summary>Gives each control with a resourcekey attribute its text from the module's resource file.</summary>
+        ''' <summary>
+        ''' Gives each control with a resourcekey attribute, and each field label without text (by its
+        ''' ID), its text from the module's resource file.
+        ''' </summary>
         Private Shared Sub LocalizeControls(ByVal parent As Control, ByVal resourceFile As String)
             For Each child As Control In parent.Controls
                 Dim attributes As IAttributeAccessor = TryCast(child, IAttributeAccessor)
                 Dim key As String = If(attributes Is Nothing, Nothing, attributes.GetAttribute("resourcekey"))
+                Dim label As UI.UserControls.LabelControl = TryCast(child, UI.UserControls.LabelControl)
+                If key = "" AndAlso label IsNot Nothing AndAlso label.Text = "" Then key = label.ID
                 If key <> "" Then
                     Dim text As String = Services.Localization.Localization.GetString(key, resourceFile)
                     If TypeOf child Is IButtonControl Then CType(child, IButtonControl).Text = text

@@ -3,7 +3,6 @@
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports DotNetNuke.Entities.Modules
 
 Namespace DotNetNuke.UI.Utilities
 
@@ -23,23 +22,18 @@ End Namespace
 
 Namespace DotNetNuke.UI.UserControls
 
-    ''' <summary>A field label; without Text it shows "{ID}.Text" from the module's resource file.</summary>
+    ''' <summary>A field label; without Text the host page gives it "{ID}.Text" from the module's resource file.</summary>
     Public Class LabelControl
         Inherits UserControl
+        Implements ITextControl
 
-        Public Property Text As String
+        Public Property Text As String Implements ITextControl.Text
         Public Property ControlName As String
         Public Property Suffix As String
 
         Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
-            Dim caption As String = Text
-            Dim owner As Control = Parent
-            While caption = "" AndAlso owner IsNot Nothing
-                If TypeOf owner Is PortalModuleBase Then caption = Services.Localization.Localization.GetString(ID & ".Text", CType(owner, PortalModuleBase).LocalResourceFile)
-                owner = owner.Parent
-            End While
             Dim target As Control = If(ControlName = "", Nothing, NamingContainer.FindControl(ControlName))
-            writer.Write("<label" & If(target Is Nothing, "", " for=""" & target.ClientID & """") & ">" & HttpUtility.HtmlEncode(caption & Suffix) & "</label>")
+            writer.Write("<label" & If(target Is Nothing, "", " for=""" & target.ClientID & """") & ">" & HttpUtility.HtmlEncode(Text & Suffix) & "</label>")
         End Sub
 
     End Class
