@@ -49,6 +49,18 @@ Namespace DotNetNuke.Framework
             Return New HtmlTextWriter(tw, "")
         End Function
 
+        ''' <summary>
+        ''' Ends the request at a module's redirect as DNN's host does: at times Mono does not raise the
+        ''' redirect's abort again after a Catch, and an error the request then meets keeps the redirect.
+        ''' </summary>
+        Protected Overrides Sub OnError(ByVal e As EventArgs)
+            If Response.IsRequestBeingRedirected Then
+                Server.ClearError()
+            Else
+                MyBase.OnError(e)
+            End If
+        End Sub
+
         Private Function Manifest(ByVal objModule As ModuleInfo) As XDocument
             Return XDocument.Load(Server.MapPath("~/DesktopModules/" & objModule.FolderName & "/" & objModule.FolderName & ".dnn"))
         End Function
