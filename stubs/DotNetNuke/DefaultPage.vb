@@ -50,8 +50,8 @@ Namespace DotNetNuke.Framework
         End Function
 
         ''' <summary>
-        ''' Ends the request at a module's redirect as DNN's host does: at times Mono does not raise the
-        ''' redirect's abort again after a Catch, and an error the request then meets keeps the redirect.
+        ''' Keeps a module's redirect when an error follows it, as on DNN's host, where the redirect ends
+        ''' the request: at times Mono does not raise the redirect's abort again after a Catch.
         ''' </summary>
         Protected Overrides Sub OnError(ByVal e As EventArgs)
             If Response.IsRequestBeingRedirected Then
