@@ -48,6 +48,7 @@ Public Class LicenceMasterClientModuleBase
 #Region "Methods"
 
     Protected Overrides Sub OnInit(ByVal e As EventArgs)
+        MyBase.OnInit(e)
     End Sub
 
     Protected Function ProductInstallationValid() As Boolean

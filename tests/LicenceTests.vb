@@ -33,4 +33,13 @@ Public Class LicenceTests
         DataCache.RemoveCache("LicenceMasterClient:AppDownloadURL:1")
     End Sub
 
+    <Fact>
+    Public Sub InitRaisesTheInitEventOfDerivedModules()
+        Dim control As New LicenceMasterClientModuleBase
+        Dim raised As Boolean = False
+        AddHandler control.Init, Sub(sender, e) raised = True
+        GetType(System.Web.UI.Control).GetMethod("OnInit", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
+        Assert.True(raised)
+    End Sub
+
 End Class
