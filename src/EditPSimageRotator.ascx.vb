@@ -601,8 +601,8 @@ Partial Public Class EditPSimageRotator
                 Next
 
 
-                ' SaveFileContents discards any write error, so the redirect and success message
-                ' still follow a failed write.
+                ' SaveFileContents passes a write error on, so the error shows instead of the
+                ' redirect and success message.
                 SaveFileContents(strFileContents, MapPath(strCacheFileName))
 
             End If
@@ -622,12 +622,14 @@ Partial Public Class EditPSimageRotator
     ''' </summary>
     Sub SaveFileContents(ByVal strContent As String, ByVal FullPath As String)
         Try
-            Dim sw As New System.IO.StreamWriter(FullPath, False)
-            sw.Write(strContent)
-            sw.Flush()
-            sw.Close()
+            Using sw As New System.IO.StreamWriter(FullPath, False)
+                sw.Write(strContent)
+                sw.Flush()
+                sw.Close()
+            End Using
 
         Catch exc As Exception
+            Throw
         End Try
     End Sub
 
