@@ -108,9 +108,9 @@ Public Class PSimageRotatorController
     End Function
 
     ''' <summary>
-    ''' Keeps tab, LF, CR, 0x20 through 0xD7FF and 0xE000 through 0xFFFD, and drops every other
-    ''' character. For example, "a" &amp; ChrW(1) &amp; "b" becomes "ab". Nothing or empty input
-    ''' returns "".
+    ''' Keeps tab, LF, CR, 0x20 through 0xD7FF, 0xE000 through 0xFFFD and surrogate pairs (0x10000
+    ''' through 0x10FFFF), and drops every other character. For example, "a" &amp; ChrW(1) &amp;
+    ''' "b" becomes "ab". Nothing or empty input returns "".
     ''' </summary>
     Public Function stripNonValidXMLCharacters(ByVal textIn As String) As String
         'from http://www.topxml.com/code/rules_for_xml_characters_prolog_14.asp
@@ -125,9 +125,13 @@ Public Class PSimageRotatorController
             For i As Integer = 0 To textIn.Length - 1
                 current = textIn.Chars(i)
                 codepoint = AscW(current)
+                If Char.IsSurrogatePair(textIn, i) Then
+                    codepoint = Char.ConvertToUtf32(textIn, i)
+                    i += 1
+                End If
 
                 If (codepoint = &H9) OrElse (codepoint = &HA) OrElse (codepoint = &HD) OrElse ((codepoint >= &H20) AndAlso (codepoint <= &HD7FF)) OrElse ((codepoint >= &HE000) AndAlso (codepoint <= &HFFFD)) OrElse ((codepoint >= &H10000) AndAlso (codepoint <= &H10FFFF)) Then
-                    textOut.Append(ChrW(codepoint))
+                    textOut.Append(Char.ConvertFromUtf32(codepoint))
                 End If
             Next
         End If
