@@ -2,6 +2,7 @@
 <!DOCTYPE html>
 <html>
 <head runat="server">
+    <meta charset="utf-8" />
     <title>psSlideRotator</title>
     <script src="/Resources/Shared/Scripts/jquery/jquery.min.js" type="text/javascript"></script>
     <link href="/DesktopModules/psSlideRotator/module.css" type="text/css" rel="stylesheet" />
