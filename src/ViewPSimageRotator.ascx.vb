@@ -89,7 +89,7 @@ Public Class ViewPSimageRotator
 
             Dim blnIncludeExtRes As Boolean = False
             Dim blnError As Boolean = False
-            Dim objConC As System.Web.UI.Control
+            Dim objCSS As System.Web.UI.Control
             Dim strPathToScript As String = ""
             Dim intLoadExtRes As Integer = 0
 
@@ -110,7 +110,7 @@ Public Class ViewPSimageRotator
 
             IncludeFunctions.InjectjQueryLibary(Page, False, False, True, blnIncludeExtRes, strPathToScript)
 
-            objConC = Page.FindControl("CSS")
+            objCSS = Page.FindControl("CSS")
 
             Dim objPSImgRotCont As New PSimageRotatorController
 
@@ -241,10 +241,10 @@ Public Class ViewPSimageRotator
                 ' ImageList_ItemDataBound treats row 0 as this placeholder and row 1 as the
                 ' first real slide.
                 If blnResponsive Then
-                    Dim objIR As New PSimageRotatorInfo
-                    objIR.AltText = ""
-                    objIR.FilePath = "desktopmodules/psSlideRotator/images/dummy.gif"
-                    ColContent.Insert(0, objIR)
+                    Dim objPlaceholderItem As New PSimageRotatorInfo
+                    objPlaceholderItem.AltText = ""
+                    objPlaceholderItem.FilePath = "desktopmodules/psSlideRotator/images/dummy.gif"
+                    ColContent.Insert(0, objPlaceholderItem)
                 End If
 
 
@@ -263,7 +263,7 @@ Public Class ViewPSimageRotator
                             strHover += "#" & pnlImgRot.ClientID & " a:hover{color:" & Settings("TitleHoverColour") & " !important;}"
                             strHover += "</style>"
                             Dim objLit As New LiteralControl(strHover)
-                            objConC.Controls.Add(objLit)
+                            objCSS.Controls.Add(objLit)
                         End If
                         If Not Boolean.TryParse(Settings("ShowOverlayBG"), blnShowOverlayBG) Then
                             blnShowOverlayBG = True
@@ -313,11 +313,11 @@ Public Class ViewPSimageRotator
                         Dim blnRandom As Boolean = False
 
 
-                        Dim strPathToStript As String = MapPath(ControlPath + "scripts/functions.js")
+                        Dim strPathToFunctionsJS As String = MapPath(ControlPath + "scripts/functions.js")
 
                         ' functions.js is a template whose bracketed markers are replaced
                         ' below. Any marker left unreplaced reaches the browser literally.
-                        strScript = GetFileContents(strPathToStript, "")
+                        strScript = GetFileContents(strPathToFunctionsJS, "")
 
                         Boolean.TryParse(Settings("Pause"), blnPause)
                         ' .NET writes booleans as "True" and "False". JavaScript literals must
@@ -378,9 +378,7 @@ Public Class ViewPSimageRotator
                             strScript = strScript.Replace("[NEXT]", "")
                         End If
 
-                        Dim objInclude As String = ""
-                        objInclude = strScript
-                        Dim obj As New LiteralControl(objInclude)
+                        Dim obj As New LiteralControl(strScript)
                         ' AddAt(0) puts the script ahead of any existing children of
                         ' pnlJSIncludes.
                         pnlJSIncludes.Controls.AddAt(0, obj)
@@ -421,8 +419,8 @@ Public Class ViewPSimageRotator
     ''' built from a fresh copy of the item template and then joined into [PS:FLEXITEMS].
     ''' </summary>
     Protected Sub CreateFlexSliderContent(ByVal colContent As List(Of PSimageRotatorInfo))
-        Dim objTemp As Object = Settings("Template")
-        Dim strPath As String = ControlPath & "templates/" & objTemp & "/"
+        Dim objTemplate As Object = Settings("Template")
+        Dim strPath As String = ControlPath & "templates/" & objTemplate & "/"
         Dim strTemplateFileName As String = strPath & "template.htm"
         Dim strItemTemplateFileName As String = strPath & "item_template.htm"
         Dim strStylesFileName As String = strPath & ModuleId & "_style.css"
@@ -488,9 +486,9 @@ Public Class ViewPSimageRotator
     ''' </summary>
     Protected Sub CreateCycleFullScreenContent(ByVal colContent As List(Of PSimageRotatorInfo))
         Dim pnlJSIncludes As System.Web.UI.Control = Me.FindControl("pnlJSIncludes")
-        Dim objTemp As Object = Settings("Template")
+        Dim objTemplate As Object = Settings("Template")
 
-        Dim strPath As String = ControlPath & "templates/" & objTemp & "/"
+        Dim strPath As String = ControlPath & "templates/" & objTemplate & "/"
         Dim strTemplateFileName As String = strPath & "template.htm"
         Dim strItemTemplateFileName As String = strPath & "item_template.htm"
         Dim strMaxImageFileName As String = strPath & "jquery.maximage.css"
@@ -570,9 +568,7 @@ Public Class ViewPSimageRotator
                 strScript = strScript.Replace("[NEXT]", "")
             End If
 
-            Dim objInclude As String = ""
-            objInclude = strScript
-            Dim obj As New LiteralControl(objInclude)
+            Dim obj As New LiteralControl(strScript)
             pnlJSIncludes.Controls.AddAt(0, obj)
 
 
@@ -632,8 +628,8 @@ Public Class ViewPSimageRotator
     ''' plain image strip, both inserted into template.htm.
     ''' </summary>
     Protected Sub CreateInteractiveContent(ByVal colContent As List(Of PSimageRotatorInfo))
-        Dim objTemp As Object = Settings("Template")
-        Dim strPath As String = ControlPath & "templates/" & objTemp & "/"
+        Dim objTemplate As Object = Settings("Template")
+        Dim strPath As String = ControlPath & "templates/" & objTemplate & "/"
         Dim strTemplateFileName As String = strPath & "template.htm"
         Dim strItemTemplateFileName As String = strPath & "button_template.htm"
         Dim strStylesFileName As String = strPath & ModuleId & "_style.css"
@@ -695,12 +691,12 @@ Public Class ViewPSimageRotator
         strResult = Replace(strResult, "[PS:IMAGES]", strImages)
 
 
-        Dim psintButton As New WebControls.Literal
+        Dim psInteractive As New WebControls.Literal
 
 
-        psintButton.Text = strResult
+        psInteractive.Text = strResult
 
-        psPHInter.Controls.Add(psintButton)
+        psPHInter.Controls.Add(psInteractive)
 
 
         If Not DotNetNuke.UI.Utilities.ClientAPI.IsClientScriptBlockRegistered(Page, strPath & ModuleId & "_script.js") Then
@@ -830,10 +826,10 @@ Public Class ViewPSimageRotator
 
 
                 If intRow = 0 And intItemsCount > 1 And blnResponsive Then
-                    Dim intSmallHeight As Integer, intSmallWidth As Integer
-                    GaldeNoCommon.GetImageSize(Server.MapPath(imgLink.ImageUrl), intSmallHeight, intSmallWidth)
+                    Dim intSmallWidth As Integer, intSmallHeight As Integer
+                    GaldeNoCommon.GetImageSize(Server.MapPath(imgLink.ImageUrl), intSmallWidth, intSmallHeight)
                     imgLink.CssClass = ""
-                    imgLink.Width = intSmallHeight
+                    imgLink.Width = intSmallWidth
                 End If
 
             End If
@@ -856,24 +852,23 @@ Public Class ViewPSimageRotator
             strTextOverlayVertPosUnit = "px"
             If intContentType = 1 Then
                 blnShowTextOverlay = True
-                ' The cases are strings but intShowTextOverlayPos is an Integer, so each case
-                ' is converted to a number before comparing. 0 and unknown values hide the
-                ' overlay. 1 is top, 2 is centered, 3 is bottom, and 4 is a custom offset.
+                ' 0 and unknown values hide the overlay. 1 is top, 2 is centered, 3 is
+                ' bottom, and 4 is a custom offset.
                 Select Case intShowTextOverlayPos
-                    Case "0"
+                    Case 0
                         blnShowTextOverlay = False
-                    Case "1"
+                    Case 1
                         intTextOverlayPos = 0
-                    Case "2"
+                    Case 2
                         ' Centers the overlay vertically. Example: height 300 and overlay
                         ' height 60 give 300/2 - 60/2 = 120. The division yields a Double,
                         ' which is rounded when stored in the Int32 field, so 150.5 becomes
                         ' 150 under round-half-to-even.
                         intTextOverlayPos = intHeight / 2 - intTextOverlayHeight / 2
-                    Case "3"
+                    Case 3
                         intTextOverlayPos = 0
                         strVertPos = "bottom"
-                    Case "4"
+                    Case 4
                         If blnResponsive Then
                             intTextOverlayPos = dblCustomTextOverlayPos
                             strTextOverlayVertPosUnit = "%"
