@@ -51,26 +51,26 @@ Partial Public Class EditPSimageRotator
             pnlMsgSuccess.Visible = False
 
             'This is used to determine jQuery Library loading
-            Dim blnTemplateLoadSuccess As Boolean = False
+            Dim blnIncludeExtRes As Boolean = False
             Dim strFileLocation As String = ""
             Dim intLoadLibrary As Integer = 0
 
-            blnTemplateLoadSuccess = False
+            blnIncludeExtRes = False
 
             'Check the setting and see if it checks 
             If Integer.TryParse(Settings("LoadJQueryOption"), intLoadLibrary) Then
                 ' A LoadJQueryOption of 2 points at the module's own scripts/jquery.min.js, and 0
-                ' passes True as blnTemplateLoadSuccess. Any other or unparsable value keeps both
+                ' passes True as blnIncludeExtRes. Any other or unparsable value keeps both
                 ' defaults.
                 Select Case intLoadLibrary
                     Case 2
                         strFileLocation = Me.ControlPath + "scripts/jquery.min.js"
                     Case 0
-                        blnTemplateLoadSuccess = True
+                        blnIncludeExtRes = True
                 End Select
             End If
 
-            IncludeFunctions.InjectjQueryLibary(Me.Page, False, False, True, blnTemplateLoadSuccess, strFileLocation)
+            IncludeFunctions.InjectjQueryLibary(Me.Page, False, False, True, blnIncludeExtRes, strFileLocation)
 
             Me.cmdDelete.Visible = False
 
@@ -209,9 +209,9 @@ Partial Public Class EditPSimageRotator
 
             ' Runs on every request, postbacks included, because dynamically added script controls
             ' are not recreated by the page and must be added each time.
-            Dim objectNewControl As Control = Me.FindControl("pnlJSIncludes")
+            Dim objJSIncludes As Control = Me.FindControl("pnlJSIncludes")
 
-            If Not (objectNewControl Is Nothing) Then
+            If Not (objJSIncludes Is Nothing) Then
                 'add a script tag to the head
                 Dim objNewHtmlScript As New HtmlControls.HtmlGenericControl("script")
 
@@ -223,16 +223,16 @@ Partial Public Class EditPSimageRotator
                 ' Every insertion goes in at position 0, so later additions render first. For
                 ' content type 3 the final order is ColorPicker.js, the init script, then pimg.js,
                 ' which puts attachColorPicker in place before the init code calls it.
-                objectNewControl.Controls.AddAt(0, objNewHtmlScript)
+                objJSIncludes.Controls.AddAt(0, objNewHtmlScript)
 
                 'Pre register the colour picker fuction for buttons
                 If intContentType = 3 Then
                     ' Uses ClientID because the rendered id of a textbox inside the module's
                     ' naming containers differs from its server ID.
-                    Dim strTmp As String = "jQuery('#" + tbxThumbColour.ClientID + "').attachColorPicker();"
-                    strTmp += "jQuery('#" + tbxThumbHoverColour.ClientID + "').attachColorPicker();"
-                    strTmp += "jQuery('#" + tbxThumbTextColour.ClientID + "').attachColorPicker();"
-                    strTmp += "jQuery('#" + tbxThumbTextHoverColour.ClientID + "').attachColorPicker();"
+                    Dim strAttachCalls As String = "jQuery('#" + tbxThumbColour.ClientID + "').attachColorPicker();"
+                    strAttachCalls += "jQuery('#" + tbxThumbHoverColour.ClientID + "').attachColorPicker();"
+                    strAttachCalls += "jQuery('#" + tbxThumbTextColour.ClientID + "').attachColorPicker();"
+                    strAttachCalls += "jQuery('#" + tbxThumbTextHoverColour.ClientID + "').attachColorPicker();"
 
 
                     ' The template's [CONTROLS] placeholder receives the four attach calls. If the
@@ -241,7 +241,7 @@ Partial Public Class EditPSimageRotator
                     Dim strFileContents As String = GetFileContents(MapPath(Me.ControlPath + "scripts/ColorPickerInit.js"))
 
                     If (strFileContents <> "") Then
-                        strFileContents = strFileContents.Replace("[CONTROLS]", strTmp)
+                        strFileContents = strFileContents.Replace("[CONTROLS]", strAttachCalls)
                     End If
 
                     'finally register it before the page closes
@@ -249,7 +249,7 @@ Partial Public Class EditPSimageRotator
                     ' A Label writes Text without encoding, so the template file must contain its
                     ' own script element.
                     lblTemplateJS.Text = strFileContents
-                    objectNewControl.Controls.AddAt(0, lblTemplateJS)
+                    objJSIncludes.Controls.AddAt(0, lblTemplateJS)
 
                     'add the colour picker script tag
                     objNewHtmlScript = New HtmlControls.HtmlGenericControl("script")
@@ -258,7 +258,7 @@ Partial Public Class EditPSimageRotator
                     objNewHtmlScript.Attributes.Item("type") = "text/javascript"
 
                     objNewHtmlScript.Attributes.Item("src") = ControlPath + "scripts/ColorPicker.js"
-                    objectNewControl.Controls.AddAt(0, objNewHtmlScript)
+                    objJSIncludes.Controls.AddAt(0, objNewHtmlScript)
 
                 End If
             End If
@@ -287,7 +287,7 @@ Partial Public Class EditPSimageRotator
         ' Header and footer rows carry no buttons and are skipped.
         If e.Row.RowType = DataControlRowType.DataRow Then
             'Creates a reference to the button
-            Dim btnDel As New ImageButton
+            Dim btnDel As ImageButton
             ' FindControl returns Nothing when the row template lacks the control, so each lookup
             ' is checked before use.
             btnDel = CType(e.Row.FindControl("btnDelete"), ImageButton)
@@ -301,7 +301,7 @@ Partial Public Class EditPSimageRotator
 
 
             'Creates a reference to the preview image
-            Dim imgPreview As New Image
+            Dim imgPreview As Image
             imgPreview = CType(e.Row.FindControl("imgPreview"), Image)
 
             'Checks to make sure its not null
@@ -316,8 +316,8 @@ Partial Public Class EditPSimageRotator
             End If
 
 
-            Dim btnDown As New ImageButton
-            Dim btnUp As New ImageButton
+            Dim btnDown As ImageButton
+            Dim btnUp As ImageButton
 
             'First row remove move up button
             If e.Row.RowIndex = 0 Then
@@ -362,7 +362,7 @@ Partial Public Class EditPSimageRotator
         ' Same row rules as grdImages_RowDataBound, without the preview image handling.
         If e.Row.RowType = DataControlRowType.DataRow Then
             'Creates a reference to the button
-            Dim btnDel As New ImageButton
+            Dim btnDel As ImageButton
             btnDel = CType(e.Row.FindControl("btnDelete"), ImageButton)
 
             'Checks to make sure its not null
@@ -372,8 +372,8 @@ Partial Public Class EditPSimageRotator
 
             End If
 
-            Dim btnDown As New ImageButton
-            Dim btnUp As New ImageButton
+            Dim btnDown As ImageButton
+            Dim btnUp As ImageButton
 
             'First row remove move up button
             If e.Row.RowIndex = 0 Then
@@ -518,8 +518,8 @@ Partial Public Class EditPSimageRotator
             If intContentType = 3 Then
                 'Set up
                 Dim strFileContents As String = ""
-                Dim objTmp As Object = Settings("Template")
-                Dim strCacheFileName As String = Me.ControlPath & "templates/" & objTmp & "/" & CType(Me.ModuleId, String) & "_button_styles.css"
+                Dim objTemplate As Object = Settings("Template")
+                Dim strCacheFileName As String = Me.ControlPath & "templates/" & objTemplate & "/" & CType(Me.ModuleId, String) & "_button_styles.css"
                 Dim strUrl As String = ""
 
                 Dim objFileCtrl As New DotNetNuke.Services.FileSystem.FileController
@@ -686,36 +686,35 @@ Partial Public Class EditPSimageRotator
 
         'Move item down
         If e.CommandName = "MoveDown" Then
-            Dim intArg As Integer = CType(e.CommandArgument, Integer)
             Dim index As Integer = CType(e.CommandArgument, Integer)
 
             ' CommandArgument here is the row index, not the ItemId as for Delete and Edit, so
             ' DataKeys must be declared with both "Order" and "ItemID". The Down button is hidden
             ' on the last row, so index + 1 names an existing row.
-            Dim tmpOri As Integer = CType(CType(sender, GridView).DataKeys(CType(e.CommandArgument, Integer)).Values("Order"), Integer)
-            Dim tmpItem As Integer = CType(CType(sender, GridView).DataKeys(CType(e.CommandArgument, Integer)).Values("ItemID"), Integer)
-            Dim index2 As Integer = index + 1
-            Dim tmpDestOri As Integer = CType(CType(sender, GridView).DataKeys(index2).Values("Order"), Integer)
-            Dim tmpDestItem As Integer = CType(CType(sender, GridView).DataKeys(index2).Values("ItemID"), Integer)
+            Dim intOrder As Integer = CType(CType(sender, GridView).DataKeys(index).Values("Order"), Integer)
+            Dim intItemId As Integer = CType(CType(sender, GridView).DataKeys(index).Values("ItemID"), Integer)
+            Dim intDestIndex As Integer = index + 1
+            Dim intDestOrder As Integer = CType(CType(sender, GridView).DataKeys(intDestIndex).Values("Order"), Integer)
+            Dim intDestItemId As Integer = CType(CType(sender, GridView).DataKeys(intDestIndex).Values("ItemID"), Integer)
 
             Dim objPSimageRotatorCtl As New PSimageRotatorController
 
-            Dim objPSimageRotatorInfo As PSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, tmpItem)
+            Dim objPSimageRotatorInfo As PSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, intItemId)
 
             If Not objPSimageRotatorInfo Is Nothing Then
 
                 ' Swaps the two Order values. For example, rows with Order 10 and 20 become 20 and
                 ' 10. These are two separate updates, so if the second record is not found, both
                 ' records end up holding the same Order.
-                objPSimageRotatorInfo.Order = tmpDestOri
+                objPSimageRotatorInfo.Order = intDestOrder
                 objPSimageRotatorCtl.UpdatepsSlideRotator(objPSimageRotatorInfo)
 
             End If
 
-            objPSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, tmpDestItem)
+            objPSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, intDestItemId)
             If Not objPSimageRotatorInfo Is Nothing Then
 
-                objPSimageRotatorInfo.Order = tmpOri
+                objPSimageRotatorInfo.Order = intOrder
                 objPSimageRotatorCtl.UpdatepsSlideRotator(objPSimageRotatorInfo)
 
             End If
@@ -726,32 +725,31 @@ Partial Public Class EditPSimageRotator
 
         'Move item up
         If e.CommandName = "MoveUp" Then
-            Dim intArg As Integer = CType(e.CommandArgument, Integer)
             Dim index As Integer = CType(e.CommandArgument, Integer)
 
             ' Mirror of MoveDown. The Up button is hidden on row 0, so index - 1 is never
             ' negative.
-            Dim tmpOri As Integer = CType(CType(sender, GridView).DataKeys(CType(e.CommandArgument, Integer)).Values("Order"), Integer)
-            Dim tmpItem As Integer = CType(CType(sender, GridView).DataKeys(CType(e.CommandArgument, Integer)).Values("ItemID"), Integer)
-            Dim index2 As Integer = index - 1
-            Dim tmpDestOri As Integer = CType(CType(sender, GridView).DataKeys(index2).Values("Order"), Integer)
-            Dim tmpDestItem As Integer = CType(CType(sender, GridView).DataKeys(index2).Values("ItemID"), Integer)
+            Dim intOrder As Integer = CType(CType(sender, GridView).DataKeys(index).Values("Order"), Integer)
+            Dim intItemId As Integer = CType(CType(sender, GridView).DataKeys(index).Values("ItemID"), Integer)
+            Dim intDestIndex As Integer = index - 1
+            Dim intDestOrder As Integer = CType(CType(sender, GridView).DataKeys(intDestIndex).Values("Order"), Integer)
+            Dim intDestItemId As Integer = CType(CType(sender, GridView).DataKeys(intDestIndex).Values("ItemID"), Integer)
 
             Dim objPSimageRotatorCtl As New PSimageRotatorController
 
-            Dim objPSimageRotatorInfo As PSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, tmpItem)
+            Dim objPSimageRotatorInfo As PSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, intItemId)
 
             If Not objPSimageRotatorInfo Is Nothing Then
 
-                objPSimageRotatorInfo.Order = tmpDestOri
+                objPSimageRotatorInfo.Order = intDestOrder
                 objPSimageRotatorCtl.UpdatepsSlideRotator(objPSimageRotatorInfo)
 
             End If
 
-            objPSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, tmpDestItem)
+            objPSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, intDestItemId)
             If Not objPSimageRotatorInfo Is Nothing Then
 
-                objPSimageRotatorInfo.Order = tmpOri
+                objPSimageRotatorInfo.Order = intOrder
                 objPSimageRotatorCtl.UpdatepsSlideRotator(objPSimageRotatorInfo)
 
             End If
@@ -786,30 +784,29 @@ Partial Public Class EditPSimageRotator
         'Move item down
         If e.CommandName = "MoveDown" Then
             ' Same commands and argument rules as grdImages_rowCommand, applied to the HTML grid.
-            Dim intArg As Integer = CType(e.CommandArgument, Integer)
             Dim index As Integer = CType(e.CommandArgument, Integer)
 
-            Dim tmpOri As Integer = CType(CType(sender, GridView).DataKeys(CType(e.CommandArgument, Integer)).Values("Order"), Integer)
-            Dim tmpItem As Integer = CType(CType(sender, GridView).DataKeys(CType(e.CommandArgument, Integer)).Values("ItemID"), Integer)
-            Dim index2 As Integer = index + 1
-            Dim tmpDestOri As Integer = CType(CType(sender, GridView).DataKeys(index2).Values("Order"), Integer)
-            Dim tmpDestItem As Integer = CType(CType(sender, GridView).DataKeys(index2).Values("ItemID"), Integer)
+            Dim intOrder As Integer = CType(CType(sender, GridView).DataKeys(index).Values("Order"), Integer)
+            Dim intItemId As Integer = CType(CType(sender, GridView).DataKeys(index).Values("ItemID"), Integer)
+            Dim intDestIndex As Integer = index + 1
+            Dim intDestOrder As Integer = CType(CType(sender, GridView).DataKeys(intDestIndex).Values("Order"), Integer)
+            Dim intDestItemId As Integer = CType(CType(sender, GridView).DataKeys(intDestIndex).Values("ItemID"), Integer)
 
             Dim objPSimageRotatorCtl As New PSimageRotatorController
 
-            Dim objPSimageRotatorInfo As PSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, tmpItem)
+            Dim objPSimageRotatorInfo As PSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, intItemId)
 
             If Not objPSimageRotatorInfo Is Nothing Then
 
-                objPSimageRotatorInfo.Order = tmpDestOri
+                objPSimageRotatorInfo.Order = intDestOrder
                 objPSimageRotatorCtl.UpdatepsSlideRotator(objPSimageRotatorInfo)
 
             End If
 
-            objPSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, tmpDestItem)
+            objPSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, intDestItemId)
             If Not objPSimageRotatorInfo Is Nothing Then
 
-                objPSimageRotatorInfo.Order = tmpOri
+                objPSimageRotatorInfo.Order = intOrder
                 objPSimageRotatorCtl.UpdatepsSlideRotator(objPSimageRotatorInfo)
 
             End If
@@ -820,30 +817,29 @@ Partial Public Class EditPSimageRotator
 
         'Move item up
         If e.CommandName = "MoveUp" Then
-            Dim intArg As Integer = CType(e.CommandArgument, Integer)
             Dim index As Integer = CType(e.CommandArgument, Integer)
 
-            Dim tmpOri As Integer = CType(CType(sender, GridView).DataKeys(CType(e.CommandArgument, Integer)).Values("Order"), Integer)
-            Dim tmpItem As Integer = CType(CType(sender, GridView).DataKeys(CType(e.CommandArgument, Integer)).Values("ItemID"), Integer)
-            Dim index2 As Integer = index - 1
-            Dim tmpDestOri As Integer = CType(CType(sender, GridView).DataKeys(index2).Values("Order"), Integer)
-            Dim tmpDestItem As Integer = CType(CType(sender, GridView).DataKeys(index2).Values("ItemID"), Integer)
+            Dim intOrder As Integer = CType(CType(sender, GridView).DataKeys(index).Values("Order"), Integer)
+            Dim intItemId As Integer = CType(CType(sender, GridView).DataKeys(index).Values("ItemID"), Integer)
+            Dim intDestIndex As Integer = index - 1
+            Dim intDestOrder As Integer = CType(CType(sender, GridView).DataKeys(intDestIndex).Values("Order"), Integer)
+            Dim intDestItemId As Integer = CType(CType(sender, GridView).DataKeys(intDestIndex).Values("ItemID"), Integer)
 
             Dim objPSimageRotatorCtl As New PSimageRotatorController
 
-            Dim objPSimageRotatorInfo As PSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, tmpItem)
+            Dim objPSimageRotatorInfo As PSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, intItemId)
 
             If Not objPSimageRotatorInfo Is Nothing Then
 
-                objPSimageRotatorInfo.Order = tmpDestOri
+                objPSimageRotatorInfo.Order = intDestOrder
                 objPSimageRotatorCtl.UpdatepsSlideRotator(objPSimageRotatorInfo)
 
             End If
 
-            objPSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, tmpDestItem)
+            objPSimageRotatorInfo = objPSimageRotatorCtl.GetpsSlideRotator(ModuleId, intDestItemId)
             If Not objPSimageRotatorInfo Is Nothing Then
 
-                objPSimageRotatorInfo.Order = tmpOri
+                objPSimageRotatorInfo.Order = intOrder
                 objPSimageRotatorCtl.UpdatepsSlideRotator(objPSimageRotatorInfo)
 
             End If
@@ -928,11 +924,9 @@ Partial Public Class EditPSimageRotator
         ' Returns an empty string on any read failure, after the error has been reported.
         Dim strContents As String = ""
         Try
-            Dim objStreamReader As System.IO.StreamReader
-            objStreamReader = New System.IO.StreamReader(FullPath)
-            Dim strFileContents As String = objStreamReader.ReadToEnd()
+            Dim objStreamReader As New System.IO.StreamReader(FullPath)
+            strContents = objStreamReader.ReadToEnd()
             objStreamReader.Close()
-            strContents = strFileContents
 
         Catch objException As Exception
             ProcessModuleLoadException(Me, objException)
