@@ -23,10 +23,10 @@ Public Class GaldeNoCommon
         width = 0
 
         Try
-            Dim dimageImage As System.Drawing.Image = System.Drawing.Image.FromFile(imagepath)
-            height = dimageImage.Height
-            width = dimageImage.Width
-            dimageImage.Dispose()
+            Dim objImage As System.Drawing.Image = System.Drawing.Image.FromFile(imagepath)
+            height = objImage.Height
+            width = objImage.Width
+            objImage.Dispose()
             ' Some hosts do not permit drawing of images
         Catch exc As Exception
         End Try

@@ -39,7 +39,7 @@ Public Class PSimageRotatorInfo
 #End Region
 
 
-#Region " Public Methods "
+#Region " Public Properties "
 
     Public Property ModuleId() As Integer
         Get
@@ -189,7 +189,7 @@ Public Class PSimageRotatorInfo
 
 #End Region
 
-#Region "lovely stuff"
+#Region " Thumbnail and Button Properties "
     Public Property ThumbFileURL() As String
         Get
             Return _ThumbFileURL

@@ -115,11 +115,11 @@ Public Class SqlDataProvider
     Public Overrides Function GetpsSlideRotators(ByVal ModuleId As Integer, ByVal ContentType As Integer) As IDataReader
         ' The caller must close the returned reader; the connection opened from the connection
         ' string is released only when the reader is closed.
-        Return CType(SqlHelper.ExecuteReader(ConnectionString, GetFullyQualifiedName("GetpsSlideRotators"), ModuleId, ContentType), IDataReader)
+        Return SqlHelper.ExecuteReader(ConnectionString, GetFullyQualifiedName("GetpsSlideRotators"), ModuleId, ContentType)
     End Function
 
     Public Overrides Function GetpsSlideRotator(ByVal ModuleId As Integer, ByVal ItemId As Integer) As IDataReader
-        Return CType(SqlHelper.ExecuteReader(ConnectionString, GetFullyQualifiedName("GetpsSlideRotator"), ModuleId, ItemId), IDataReader)
+        Return SqlHelper.ExecuteReader(ConnectionString, GetFullyQualifiedName("GetpsSlideRotator"), ModuleId, ItemId)
     End Function
 
     Public Overrides Sub AddpsSlideRotator(ByVal ModuleId As Integer, ByVal FileURL As String, ByVal Title As String, ByVal AltText As String, ByVal HTML As String, ByVal [Order] As Integer, ByVal LinkURL As String, ByVal LinkType As String, ByVal ContentType As Integer, ByVal UserId As Integer, ByVal ThumbFileURL As String, ByVal ButtonFileURL As String, ByVal ButtonOnFileURL As String, ByVal ButtonHexColour As String, ByVal ButtonOnHexColour As String, ByVal ButtonTextHexColour As String, ByVal ButtonTextOnHexColour As String)
