@@ -621,16 +621,11 @@ Partial Public Class EditPSimageRotator
     ''' The False argument makes StreamWriter overwrite the file instead of appending.
     ''' </summary>
     Sub SaveFileContents(ByVal strContent As String, ByVal FullPath As String)
-        Try
-            Using sw As New System.IO.StreamWriter(FullPath, False)
-                sw.Write(strContent)
-                sw.Flush()
-                sw.Close()
-            End Using
-
-        Catch exc As Exception
-            Throw
-        End Try
+        Using sw As New System.IO.StreamWriter(FullPath, False)
+            sw.Write(strContent)
+            sw.Flush()
+            sw.Close()
+        End Using
     End Sub
 
 
